@@ -265,7 +265,7 @@ Partial Public Class Form1
             Dim basePath As String = Path.GetFullPath(root & "\")
             ' The trailing separator stops a sibling folder from matching. With root "C:\pkg" the
             ' base is "C:\pkg\", so "C:\pkg2\a.pdf" is rejected.
-            If Not basePath.EndsWith("\") Then basePath &= "\"
+            If Not basePath.EndsWith(Path.DirectorySeparatorChar.ToString()) Then basePath &= Path.DirectorySeparatorChar
             Dim fullPath As String = Path.GetFullPath(target)
             ' Windows paths ignore case, so the prefix test does too.
             Return fullPath.StartsWith(basePath, StringComparison.OrdinalIgnoreCase)

@@ -295,25 +295,6 @@ Partial Public Class Form1
         '戻り先変数にテキスト挿入
     End Sub
 
-    '指定パスが基準フォルダ内にあるか判定
-    Private Function IsInsideFolder(ByVal baseDir As String, ByVal target As String) As Boolean
-        ' GetFullPath resolves ".." segments, so a file name such as "..\x" in the index resolves
-        ' outside baseDir and gives False. An invalid path also gives False instead of an
-        ' exception.
-        Try
-            Dim fullBase As String = Path.GetFullPath(baseDir)
-            ' The trailing separator stops a sibling folder from passing. "C:\doc" would otherwise
-            ' prefix-match "C:\doc2\a.pdf".
-            If Not fullBase.EndsWith(Path.DirectorySeparatorChar.ToString()) Then
-                fullBase &= Path.DirectorySeparatorChar
-            End If
-            Dim fullTarget As String = Path.GetFullPath(target)
-            Return fullTarget.StartsWith(fullBase, StringComparison.OrdinalIgnoreCase)
-        Catch ex As Exception
-            Return False
-        End Try
-    End Function
-
     'ペイントイベントハンドラ
     Public Sub main_CellPainting(ByVal sender As Object, ByVal e As     _
        System.Windows.Forms.DataGridViewCellPaintingEventArgs) _

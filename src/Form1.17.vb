@@ -288,23 +288,5 @@ Partial Public Class Form1
 
     End Sub
 
-    '対象パスが基準フォルダの中にあるかを調べる
-    Private Shared Function IsUnderFolder(ByVal baseDir As String, ByVal target As String) As Boolean
-        Try
-            Dim basePath As String = IO.Path.GetFullPath(baseDir)
-            If Not basePath.EndsWith(IO.Path.DirectorySeparatorChar.ToString()) Then
-                basePath &= IO.Path.DirectorySeparatorChar
-            End If
-            Dim fullPath As String = IO.Path.GetFullPath(target)
-            ' The separator appended above stops a sibling folder from matching by prefix: base
-            ' "C:\D\OTHRS\" does not match "C:\D\OTHRS2\A.PDF", though "C:\D\OTHRS" would.
-            Return fullPath.StartsWith(basePath, StringComparison.OrdinalIgnoreCase)
-        Catch ex As Exception
-            ' Any path GetFullPath rejects, such as one with invalid characters, counts as outside
-            ' the folder.
-            Return False
-        End Try
-    End Function
-
 
 End Class

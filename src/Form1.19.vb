@@ -304,25 +304,6 @@ Partial Public Class Form1
         actcon = tlp4
     End Sub '100919 追加  レポートタブの中身*************************
 
-    ''' <summary>
-    ''' Returns True only if target resolves inside baseDir. GetFullPath collapses ".." parts, so a
-    ''' file name like "..\x" lands outside and is refused. The added trailing separator keeps
-    ''' "C:\a\REPORT2\x" from matching base "C:\a\REPORT". Any path exception counts as outside.
-    ''' </summary>
-    Private Function IsInFolder(ByVal baseDir As String, ByVal target As String) As Boolean
-        Try
-            Dim basePath As String = Path.GetFullPath(baseDir)
-            If Not basePath.EndsWith(Path.DirectorySeparatorChar.ToString()) Then
-                basePath &= Path.DirectorySeparatorChar
-            End If
-            Dim fullPath As String = Path.GetFullPath(target)
-            ' The comparison ignores case, matching Windows path rules.
-            Return fullPath.StartsWith(basePath, StringComparison.OrdinalIgnoreCase)
-        Catch ex As Exception
-            Return False
-        End Try
-    End Function
-
     '一覧クリック
     '2010/10/18修正　ボタン押下ですクリックしないとダメ仕様に
     Public Sub report_CellPainting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellPaintingEventArgs) Handles report.CellPainting

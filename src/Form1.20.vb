@@ -181,6 +181,7 @@ Partial Public Class Form1
     ''' TableLayoutPanel4 and tlp4. Any other tab name leaves actcon as it was.
     ''' </summary>
     Private Sub TabControl1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles TabControl1.SelectedIndexChanged
+        On Error Resume Next
         Dim selectedName As String = TabControl1.SelectedTab.Name
         Select Case selectedName
             Case "TabPage1"

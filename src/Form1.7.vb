@@ -544,23 +544,5 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Shared Function IsInsideFolder(ByVal baseDir As String, ByVal target As String) As Boolean
-        Try
-            Dim basePath As String = Path.GetFullPath(baseDir)
-            ' The trailing separator keeps a sibling like "C:\W\PLANX\a.pdf" from matching the
-            ' base "C:\W\PLAN".
-            If Not basePath.EndsWith(Path.DirectorySeparatorChar.ToString()) Then
-                basePath &= Path.DirectorySeparatorChar
-            End If
-            ' Both sides are full paths, so "." and ".." segments are resolved before the prefix
-            ' test. Case is ignored, as on Windows file systems.
-            Return Path.GetFullPath(target).StartsWith(basePath, StringComparison.OrdinalIgnoreCase)
-        Catch ex As Exception
-            ' A path that cannot be resolved, such as one with invalid characters, counts as
-            ' outside.
-            Return False
-        End Try
-    End Function
-
 
 End Class

@@ -16,7 +16,9 @@ Partial Public Class Form1
     Friend WithEvents PrintDialog1 As System.Windows.Forms.PrintDialog
 
 #Region "変数（リージョン)"
-
+    Dim FolderName As String
+    Dim draffile As String
+    Dim conname As Label
 
 #End Region
 

@@ -1,0 +1,13 @@
+Public NotInheritable Class AboutBox1
+
+    Private Sub AboutBox1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Me.Text = My.Application.Info.ProductName & " のバージョン情報"
+        Me.LabelProductName.Text = My.Application.Info.ProductName
+        Me.LabelVersion.Text = "バージョン " & My.Application.Info.Version.ToString
+    End Sub
+
+    Private Sub OKButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OKButton.Click
+        Me.Close()
+    End Sub
+
+End Class
