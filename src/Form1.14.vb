@@ -640,7 +640,7 @@ Partial Public Class Form1
             Dim basePath As String = System.IO.Path.GetFullPath(baseDir)
             ' Without the trailing separator, a base of ...\SALVAGE would also accept
             ' ...\SALVAGE2\x.
-            If Not basePath.EndsWith("\") Then basePath += "\"
+            If Not basePath.EndsWith(System.IO.Path.DirectorySeparatorChar.ToString()) Then basePath += System.IO.Path.DirectorySeparatorChar
             ' GetFullPath resolves ".." and relative parts against the current directory before
             ' comparing. Case is ignored because Windows paths are case-insensitive.
             Return System.IO.Path.GetFullPath(target).StartsWith(basePath, StringComparison.OrdinalIgnoreCase)

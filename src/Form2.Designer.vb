@@ -2,19 +2,6 @@
 Partial Class Form2
     Inherits System.Windows.Forms.Form
 
-    <System.Diagnostics.DebuggerNonUserCode()> _
-    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
-        Try
-            If disposing AndAlso components IsNot Nothing Then
-                components.Dispose()
-            End If
-        Finally
-            MyBase.Dispose(disposing)
-        End Try
-    End Sub
-
-    Private components As System.ComponentModel.IContainer
-
     ' オリジナルファイルの一覧。列 0 はファイル名（リンク）、列 1 は種類、列 2 は ORG\ の下のフルパス。
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()

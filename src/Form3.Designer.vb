@@ -2,19 +2,6 @@
 Partial Class Form3
     Inherits System.Windows.Forms.Form
 
-    <System.Diagnostics.DebuggerNonUserCode()> _
-    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
-        Try
-            If disposing AndAlso components IsNot Nothing Then
-                components.Dispose()
-            End If
-        Finally
-            MyBase.Dispose(disposing)
-        End Try
-    End Sub
-
-    Private components As System.ComponentModel.IContainer
-
     ' 詳細情報の表。列 0 と 1 は項目名を一文字目と残りに分けて表示し、列 2 に値を表示する。
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
@@ -43,7 +30,7 @@ Partial Class Form3
         Me.DataGridView2.Columns(0).DefaultCellStyle.BackColor = System.Drawing.Color.LightCyan
         Me.DataGridView2.Columns(0).DefaultCellStyle.SelectionBackColor = System.Drawing.Color.LightCyan
         Me.DataGridView2.Columns(0).DefaultCellStyle.SelectionForeColor = System.Drawing.Color.Black
-        Me.DataGridView2.Columns(0).Width = 13
+        Me.DataGridView2.Columns(0).Width = 24
         Me.DataGridView2.Columns(1).DefaultCellStyle.BackColor = System.Drawing.Color.LightCyan
         Me.DataGridView2.Columns(1).DefaultCellStyle.SelectionBackColor = System.Drawing.Color.LightCyan
         Me.DataGridView2.Columns(1).DefaultCellStyle.SelectionForeColor = System.Drawing.Color.Black
