@@ -275,7 +275,7 @@ Partial Public Class Form1
             If esekiStart(0).SelectNodes("発注者コード").Count <> 0 Then
 
                 ' codefile and beforcode are set before codechenge runs. The row takes the "code ：
-                ' aftercode" form only when aftercode is not Nothing afterwards. An empty code
+                ' aftercode" form only when aftercode is not empty afterwards. An empty code
                 ' skips the lookup entirely.
                 beforcode = esekiStart(0).Item("発注者コード").InnerText
 
@@ -293,7 +293,7 @@ Partial Public Class Form1
                     codechenge()
 
 
-                    If aftercode Is Nothing Then
+                    If aftercode = "" Then
 
                         hyoukouji.Rows.Add("発", "注者コード", esekiStart(0).Item("発注者コード").InnerText)
 

@@ -221,9 +221,9 @@ Partial Public Class Form1
                 Else
                     codefile = FolderName + "\CODE\INDE_HAC.CSV"
                     codechenge()
-                    ' When the lookup yields Nothing, the raw code is shown instead of "code ：
+                    ' When the lookup finds no name, the raw code is shown instead of "code ：
                     ' name".
-                    If aftercode Is Nothing Then
+                    If aftercode = "" Then
                         hyoukouji.Rows.Add("発", "注者コード", hatchuusya(0).Item("発注者コード").InnerText)
                     Else
                         hyoukouji.Rows.Add("発", "注者コード", beforcode + " ： " + aftercode)

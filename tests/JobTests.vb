@@ -75,7 +75,8 @@ Public Class JobTests
     Public Sub OrdererCodeShowsItsName()
         Assert.Equal("14000000 ： 国土交通省 関東地方整備局", Row(Grid(Open(Construction()), "工事情報", ""), "発注者コード"))
         Assert.Equal("13000000 ： 国土交通省 東北地方整備局", Row(Grid(Open(Services()), "業務情報", ""), "発注者コード"))
-        Assert.DoesNotContain("国土交通省", Row(Grid(Open(Construction("99999999")), "工事情報", ""), "発注者コード"))
+        Assert.Equal("99999999", Row(Grid(Open(Construction("99999999")), "工事情報", ""), "発注者コード"))
+        Assert.Equal("99999999", Row(Grid(Open(Services("99999999")), "業務情報", ""), "発注者コード"))
     End Sub
 
     <Fact>
