@@ -208,6 +208,7 @@ Partial Public Class Form1
         ' With no 資料情報 entries, the empty grid is never added to the panel and the rest is
         ' skipped.
         If nodeList.Count = 0 Then
+            Me.ResumeLayout(False)
             Exit Sub
         End If
         For i As Integer = 0 To nodeList.Count - 1
@@ -243,9 +244,9 @@ Partial Public Class Form1
                 Dim savesa As Double
                 size = fi.Length    'ファイルサイズ
                 ' Decimal kilobytes: 1,536,000 bytes gives "1,536 KB", and 1,499 bytes rounds to
-                ' "1 KB". Under 500 bytes the "#,#" format prints nothing, leaving " KB".
+                ' "1 KB". Under 500 bytes it shows "0 KB".
                 savesa = size / 1000 'ファイルサイズ
-                mate.Rows(i).Cells(2).Value = Format(savesa, "#,#") + " KB"
+                mate.Rows(i).Cells(2).Value = Format(savesa, "#,0") + " KB"
             Else
                 mate.Rows(i).Cells(2).Value = "-"
             End If
@@ -476,8 +477,8 @@ Partial Public Class Form1
                     Dim operate As String
                     Dim openma As String
 
-                    filename = nodeList(ii).SelectNodes("資料オリジナルファイル情報").Item(j).SelectNodes("資料オリジナルファイル名").Item(0).InnerText
-                    orifi = nodeList(ii).SelectNodes("資料オリジナルファイル情報").Item(j).SelectNodes("資料オリジナルファイル名").Item(0).InnerText
+                    filename = If(nodeList(ii).SelectNodes("資料オリジナルファイル情報").Item(j).SelectNodes("資料オリジナルファイル名").Item(0)?.InnerText, "-")
+                    orifi = If(nodeList(ii).SelectNodes("資料オリジナルファイル情報").Item(j).SelectNodes("資料オリジナルファイル名").Item(0)?.InnerText, "-")
                     ' The extension is taken as the last three characters and matched
                     ' case-sensitively. "A.XLS" shows EXCEL, while "A.xls" shows "xls" and
                     ' "A.XLSX" shows "LSX".

@@ -228,6 +228,7 @@ Partial Public Class Form1
         If node.Count = 0 Then
             ' With no entries the method returns here: the grid is never added to the panel, and
             ' Button2, tlp8 and actcon stay as they were.
+            Me.ResumeLayout(False)
             Exit Sub
         End If
 
@@ -268,10 +269,9 @@ Partial Public Class Form1
                 Dim byteLength As Long = fi.Length
                 Dim k As Double
                 ' Decimal kilobytes rounded to whole numbers: 2,345,678 bytes gives 2345.678 and
-                ' shows "2,346 KB". Anything under 500 bytes rounds to 0, which "#,#" renders as
-                ' nothing, showing just " KB".
+                ' shows "2,346 KB". Anything under 500 bytes rounds to 0 and shows "0 KB".
                 k = byteLength / 1000
-                proc.Rows(datafor).Cells(2).Value = Format$(k, "#,#") & " KB"
+                proc.Rows(datafor).Cells(2).Value = Format$(k, "#,0") & " KB"
             Else
                 proc.Rows(datafor).Cells(2).Value = "-"
             End If
@@ -556,9 +556,9 @@ Partial Public Class Form1
             Else
                 For forlup = 0 To node(seleno).SelectNodes("資料オリジナルファイル情報").Count - 1
 
-                    tikuna = node(seleno).SelectNodes("資料オリジナルファイル情報").Item(forlup).SelectNodes("資料オリジナルファイル名").Item(0).InnerText
+                    tikuna = If(node(seleno).SelectNodes("資料オリジナルファイル情報").Item(forlup).SelectNodes("資料オリジナルファイル名").Item(0)?.InnerText, "-")
 
-                    tumeiei = node(seleno).SelectNodes("資料オリジナルファイル情報").Item(forlup).SelectNodes("資料オリジナルファイル名").Item(0).InnerText
+                    tumeiei = If(node(seleno).SelectNodes("資料オリジナルファイル情報").Item(forlup).SelectNodes("資料オリジナルファイル名").Item(0)?.InnerText, "-")
                     ' The last three characters decide the software: "PLAN.XLS" shows EXCEL, while
                     ' a four-letter extension such as "A.DOCX" yields "OCX" and is shown as it is.
                     tumei = Strings.Right(tumeiei, 3)

@@ -192,10 +192,9 @@ Partial Public Class Form1
 
         'Table作成
         Dim cnt10 As Integer
-        ' With no 資料情報 entries the method returns here. The grid is then never added, and the
-        ' steps after the loop (resuming layout, showing Button2, setting tlp9 and actcon) do not
-        ' run.
-        If insp_xmlnode.Count = 0 Then Exit Sub
+        ' With no 資料情報 entries the method resumes layout and returns here. The grid is then never
+        ' added, and the steps after the loop (showing Button2, setting tlp9 and actcon) do not run.
+        If insp_xmlnode.Count = 0 Then Call Me.ResumeLayout(False) : Exit Sub
         For cnt10 = 0 To insp_xmlnode.Count - 1
             insp.Rows.Add()
             insp.Rows(cnt10).Cells(0).Value = cnt10 + 1
@@ -228,10 +227,10 @@ Partial Public Class Form1
                 fisize = finane.Length
 
                 Dim fimega As Double
-                ' Sizes are in units of 1000 bytes and rounded by "#,#": 1,234,567 bytes gives
-                ' "1,235 KB". Below 0.5 KB, including empty files, the number part is blank.
+                ' Sizes are in units of 1000 bytes and rounded by "#,0": 1,234,567 bytes gives
+                ' "1,235 KB". Below 0.5 KB, including empty files, it shows "0 KB".
                 fimega = fisize / 1000
-                insp.Rows(cnt10).Cells(2).Value = Format(fimega, "#,#") & " KB"
+                insp.Rows(cnt10).Cells(2).Value = Format(fimega, "#,0") & " KB"
             Else
                 insp.Rows(cnt10).Cells(2).Value = "-"
             End If

@@ -188,10 +188,10 @@ Partial Public Class Form1
                     Dim kdata As String          '形式名
                     Dim rinkfilen As String      'パス付ファイル名　リンク
 
-                    sfilen = mainnode(rinknum).SelectNodes("資料オリジナルファイル情報").Item(i).SelectNodes("資料オリジナルファイル名").Item(0).InnerText
+                    sfilen = If(mainnode(rinknum).SelectNodes("資料オリジナルファイル情報").Item(i).SelectNodes("資料オリジナルファイル名").Item(0)?.InnerText, "-")
                     ' rinkfilen starts as the bare file name and gets the folder prefix after the
                     ' format is worked out.
-                    rinkfilen = mainnode(rinknum).SelectNodes("資料オリジナルファイル情報").Item(i).SelectNodes("資料オリジナルファイル名").Item(0).InnerText
+                    rinkfilen = If(mainnode(rinknum).SelectNodes("資料オリジナルファイル情報").Item(i).SelectNodes("資料オリジナルファイル名").Item(0)?.InnerText, "-")
                     Dim Fileext As String
                     ' The format comes from the last three characters and matches
                     ' case-sensitively. "REPORT.XLS" gives "EXCEL", "report.xls" shows "xls", and

@@ -220,6 +220,7 @@ Partial Public Class Form1
         ' With no 資料情報 elements the grid is never added to the panel, and Button2, tlp10 and
         ' actcon keep their previous state.
         If nodeList.Count = 0 Then
+            Me.ResumeLayout(False)
             Return
         End If
 
@@ -271,12 +272,11 @@ Partial Public Class Form1
                 'ファイルの大きさ（byte）を取得する
                 len = fi.Length
                 ' Sizes are divided by 1000, not 1024, so 1,234,567 bytes gives 1234.567 and shows
-                ' as "1,235 KB". A file under 500 bytes rounds to zero, and "#,#" prints nothing
-                ' for zero, leaving just " KB".
+                ' as "1,235 KB". A file under 500 bytes rounds to zero and shows "0 KB".
                 key = len / 1000
                 '単位(変えたい場合は修正)
-                '(key = len / 1000, #,#は桁区切りカンマを表示、KBは単位)
-                salv.Rows(i).Cells(2).Value = CStr(Format(key, "#,#")) + " KB"
+                '(key = len / 1000, #,0は桁区切りカンマを表示、KBは単位)
+                salv.Rows(i).Cells(2).Value = CStr(Format(key, "#,0")) + " KB"
             Else
                 salv.Rows(i).Cells(2).Value = "-"
             End If
@@ -341,8 +341,8 @@ Partial Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' Header cells (row or column index -1) keep default painting. For every data cell the content
-    ''' foreground is left out of the painted parts, and Handled stops the grid from painting the
+    ''' Header cells (row or column index -1) keep default painting. For every data cell the focus
+    ''' rectangle is left out of the painted parts, and Handled stops the grid from painting the
     ''' cell again.
     ''' </summary>
     Public Sub salv_CellPainting(ByVal sender As System.Object, _
@@ -351,9 +351,9 @@ Partial Public Class Form1
 
         'CellContentがないセル以外ならば
         If e.ColumnIndex >= 0 And e.RowIndex >= 0 Then
-            'ContentForeground以外を描画するようにする
+            'フォーカス枠以外を描画するようにする
             Dim paintParts As DataGridViewPaintParts = _
-                e.PaintParts And Not DataGridViewPaintParts.ContentForeground
+                e.PaintParts And Not DataGridViewPaintParts.Focus
 
             '描画する
             e.Paint(e.ClipBounds, paintParts)
@@ -561,12 +561,12 @@ Partial Public Class Form1
 
                     'オリジナルファイル名
                     Dim OfilName As String
-                    OfilName = nodeList2(num2).SelectNodes("資料オリジナルファイル情報").Item(p).SelectNodes("資料オリジナルファイル名").Item(0).InnerText
+                    OfilName = If(nodeList2(num2).SelectNodes("資料オリジナルファイル情報").Item(p).SelectNodes("資料オリジナルファイル名").Item(0)?.InnerText, "-")
                     'フォルダパス
                     Dim ofiPath As String
                     ' Holds the same 資料オリジナルファイル名 text as OfilName; it is used as a path relative
                     ' to the ORG folder.
-                    ofiPath = nodeList2(num2).SelectNodes("資料オリジナルファイル情報").Item(p).SelectNodes("資料オリジナルファイル名").Item(0).InnerText
+                    ofiPath = If(nodeList2(num2).SelectNodes("資料オリジナルファイル情報").Item(p).SelectNodes("資料オリジナルファイル名").Item(0)?.InnerText, "-")
                     'ファイル名の拡張子抜き取り
                     Dim ex As String = Microsoft.VisualBasic.Right(ofiPath, 3)
                     Dim ret1 As String

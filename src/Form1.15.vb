@@ -204,6 +204,7 @@ Partial Public Class Form1
         ' With no 資料情報 elements the method returns here. The grid is then not added to
         ' TableLayoutPanel11, Button2 stays as it was, and actcon is not set.
         If elemList.Count = 0 Then
+            ResumeLayout(False)
             Exit Sub
         End If
 
@@ -239,9 +240,9 @@ Partial Public Class Form1
             If System.IO.File.Exists(fpath) = True Then       'open時にファイルが存在しているか否か
                 flen = fi.Length                        ' バイト数を取得
                 ' This divides by 1000, not 1024. For example, 1,234,567 bytes becomes 1234.567,
-                ' which "#,#" shows as "1,235 KB".
+                ' which "#,0" shows as "1,235 KB".
                 fkb = flen / 1000          ' kb換算
-                main.Rows(i).Cells(2).Value = Format(fkb, "#,#") & " KB"        'ファイルサイズ
+                main.Rows(i).Cells(2).Value = Format(fkb, "#,0") & " KB"        'ファイルサイズ
             Else
                 main.Rows(i).Cells(2).Value = "-"
             End If
@@ -474,8 +475,8 @@ Partial Public Class Form1
             Else
                 Dim j As Integer
                 For j = 0 To ElemList2(tr).SelectNodes("資料オリジナルファイル情報").Count - 1
-                    opath = ElemList2(tr).SelectNodes("資料オリジナルファイル情報").Item(j).SelectNodes("資料オリジナルファイル名").Item(0).InnerText
-                    orign = ElemList2(tr).SelectNodes("資料オリジナルファイル情報").Item(j).SelectNodes("資料オリジナルファイル名").Item(0).InnerText
+                    opath = If(ElemList2(tr).SelectNodes("資料オリジナルファイル情報").Item(j).SelectNodes("資料オリジナルファイル名").Item(0)?.InnerText, "-")
+                    orign = If(ElemList2(tr).SelectNodes("資料オリジナルファイル情報").Item(j).SelectNodes("資料オリジナルファイル名").Item(0)?.InnerText, "-")
                     ' The label comes from the last three characters of the file name. For
                     ' example, "PLAN.JTD" gives "一太郎". "A.PDF" gives "PDF", and "A.DOCX" gives
                     ' "OCX".

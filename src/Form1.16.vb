@@ -258,10 +258,10 @@ Partial Public Class Form1
         oth.Columns.Add(noColumn2)
 
 
-        ' With no 資料情報 entries the method returns here, so the grid is never added to the panel,
-        ' ResumeLayout is not called, Button2 stays as it was and tlp12/actcon keep their old
-        ' values.
+        ' With no 資料情報 entries the method resumes layout and returns here, so the grid is never
+        ' added to the panel, Button2 stays as it was and tlp12/actcon keep their old values.
         If nodes.Count = 0 Then
+            Me.ResumeLayout(False)
             Exit Sub
         Else
             ' Rows(i) matches the row just added only because no sort or other insertion happens
@@ -302,10 +302,9 @@ Partial Public Class Form1
                         Dim kbsize As Double
                         filesize = fi.Length
                         ' Sizes use 1000 bytes per KB and are rounded to whole KB, so 1,536,000
-                        ' bytes shows "1,536 KB". Under 500 bytes the "#,#" format prints no
-                        ' digits.
+                        ' bytes shows "1,536 KB". Under 500 bytes it shows "0 KB".
                         kbsize = filesize / 1000
-                        oth.Rows(i).Cells(2).Value = Format(kbsize, "#,#") & " KB"
+                        oth.Rows(i).Cells(2).Value = Format(kbsize, "#,0") & " KB"
                     Else
                         '検索パスにはファイルなし
                         oth.Rows(i).Cells(2).Value = "-"
@@ -319,7 +318,7 @@ Partial Public Class Form1
                         Dim kbsize As Double
                         filesize = fi.Length
                         kbsize = filesize / 1000
-                        oth.Rows(i).Cells(2).Value = Format(kbsize, "#,#") & " KB"
+                        oth.Rows(i).Cells(2).Value = Format(kbsize, "#,0") & " KB"
                     Else
                         '検索パスにはファイルなし
                         oth.Rows(i).Cells(2).Value = "-"

@@ -211,8 +211,8 @@ Partial Public Class Form1
                     '<資料オリジナルファイル情報>
                     '・・・<資料オリジナルファイル名> ー> "DataGridView1に格納"
                     'INFO_SYORUI.XMLの資料オリジナルファイル名を格納しておく
-                    orgname = docNode.SelectNodes("資料オリジナルファイル情報")(iinn).SelectNodes("資料オリジナルファイル名")(0).InnerText
-                    file = docNode.SelectNodes("資料オリジナルファイル情報")(iinn).SelectNodes("資料オリジナルファイル名")(0).InnerText
+                    orgname = If(docNode.SelectNodes("資料オリジナルファイル情報")(iinn).SelectNodes("資料オリジナルファイル名")(0)?.InnerText, "-")
+                    file = If(docNode.SelectNodes("資料オリジナルファイル情報")(iinn).SelectNodes("資料オリジナルファイル名")(0)?.InnerText, "-")
 
                     '拡張子がXLS,DOC,JTDならソフト名、他は末尾３文字とする
                     ext = Strings.Right(file, 3)

@@ -15,7 +15,7 @@ Partial Public Class Form1
         Dim esekiStart, esekiEnd As System.Xml.XmlNodeList
         Dim i As Integer
         Dim syutyu As String
-        Dim syutyuLeng As Integer
+        Dim syutyuLeng As Decimal
         Dim syutyudo, syutyug, sindo, sinkei, syutyudosyosu, syutyudokeiku, sindokeisu, sinkeikeisu As String
         Dim decxml As XmlDocument = New XmlDocument
         Dim conStart, conEnd, tuZansetu, soft, hen As System.Xml.XmlNodeList
@@ -167,7 +167,7 @@ Partial Public Class Form1
 
                 .Rows.Add("契", "約金額", "")
                 .Rows.Add("履", "行開始日", "-")
-                .Rows.Add("履", "行終了日", "-")
+                .Rows.Add("履", "行完了日", "-")
                 .Rows.Add("業", "務自由記入欄", "-")
             End With
 
@@ -211,7 +211,7 @@ Partial Public Class Form1
             If conEnd(0).SelectNodes("契約金額").Count <> 0 Then
 
                 syutyu = conEnd(0).Item("契約金額").InnerText
-                syutyuLeng = Integer.Parse(syutyu)
+                syutyuLeng = Decimal.Parse(syutyu)
 
                 hyoukouji.Rows.Add("契", "約金額", syutyuLeng.ToString("C"))
 
@@ -454,15 +454,15 @@ Partial Public Class Form1
             ' 139.75 gives 139, 45 and 00, so keido is "1394500". Int rounds down, so this layout
             ' assumes non-negative degrees.
             syutyudokeiku = Int(sindo)
-            syutyudo = Format(Int((sindo - syutyudokeiku) * 60), "00")
-            syutyug = Format(Int(((sindo - syutyudokeiku) * 60 - syutyudo) * 60), "00")
+            syutyudo = Format(Int((CDec(sindo) - CDec(syutyudokeiku)) * 60), "00")
+            syutyug = Format(Int(((CDec(sindo) - CDec(syutyudokeiku)) * 60 - CDec(syutyudo)) * 60), "00")
             keido = syutyudokeiku & syutyudo & syutyug
 
             ' Latitude (sinkei) is converted the same way into ido. For example, 35.5 gives 35, 30
             ' and 00, so ido is "353000".
             sinkeikeisu = Int(sinkei)
-            sindokeisu = Format(Int((sinkei - sinkeikeisu) * 60), "00")
-            syutyudosyosu = Format(Int(((sinkei - sinkeikeisu) * 60 - sindokeisu) * 60), "00")
+            sindokeisu = Format(Int((CDec(sinkei) - CDec(sinkeikeisu)) * 60), "00")
+            syutyudosyosu = Format(Int(((CDec(sinkei) - CDec(sinkeikeisu)) * 60 - CDec(sindokeisu)) * 60), "00")
 
             ido = sinkeikeisu & sindokeisu & syutyudosyosu
 

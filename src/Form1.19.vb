@@ -216,7 +216,7 @@ Partial Public Class Form1
         report.Columns.Add(clo7)
 
         '資料情報要素が複数ある場合、行とセルを追加
-        If nlistreport.Count = 0 Then Exit Sub 'ファイルが存在しない場合to処理中断
+        If nlistreport.Count = 0 Then Me.ResumeLayout(False) : Exit Sub 'ファイルが存在しない場合to処理中断
         Dim report_count As Integer '行カウント用
         Dim fileInfo As System.IO.FileInfo 'リポート用ルート設定対応
         Dim filed As String 'リポート用ルート設定対応
@@ -254,9 +254,9 @@ Partial Public Class Form1
                 filegb = fileInfo.Length 'ファイルのデータ量
                 ' Divides by 1000, not 1024. For example, 2,500,000 bytes gives 2500 and shows
                 ' "2,500 KB", and 1,499 bytes shows "1 KB". Files under 500 bytes round to zero,
-                ' and "#,#" prints no digit for zero, leaving " KB".
+                ' which shows "0 KB".
                 filesize = filegb / 1000.0 'Byteから1000.0の除算をしてKBに変更
-                report.Rows(report_count).Cells(2).Value = Format(filesize, "#,#") & " KB"
+                report.Rows(report_count).Cells(2).Value = Format(filesize, "#,0") & " KB"
             Else
                 report.Rows(report_count).Cells(2).Value = "-"
             End If
@@ -467,8 +467,8 @@ Partial Public Class Form1
                 Dim orgpass As String 'オリジナルファイルのパス;2010/10/25追加
                 For contcount As Integer = 0 To nlistreport.Item(iden).SelectNodes("資料オリジナルファイル情報").Count - 1
                     '2010/10/25;オリジナルファイルのパス;追加
-                    orgname = nlistreport.Item(iden).SelectNodes("資料オリジナルファイル情報").Item(contcount).SelectNodes("資料オリジナルファイル名").Item(0).InnerText
-                    Dim ccfile As String = nlistreport.Item(iden).SelectNodes("資料オリジナルファイル情報").Item(contcount).SelectNodes("資料オリジナルファイル名").Item(0).InnerText
+                    orgname = If(nlistreport.Item(iden).SelectNodes("資料オリジナルファイル情報").Item(contcount).SelectNodes("資料オリジナルファイル名").Item(0)?.InnerText, "-")
+                    Dim ccfile As String = If(nlistreport.Item(iden).SelectNodes("資料オリジナルファイル情報").Item(contcount).SelectNodes("資料オリジナルファイル名").Item(0)?.InnerText, "-")
                     Dim styl As String '拡張子取得用
 
                     ' Only the last three characters are compared, and they are compared

@@ -86,36 +86,36 @@ Partial Public Class Form1
         Dim itemnum As String()
         Dim beforitemnum As String
         Dim afteritemnum As String
-        Dim reader As New System.IO.StreamReader(
-       codefile, System.Text.Encoding.GetEncoding("Shift-JIS"))
-        '内容を一行ずつ読み込む
-        Dim line As String = reader.ReadLine()
         If System.IO.File.Exists(codefile) Then
+            Using reader As New System.IO.StreamReader(
+           codefile, System.Text.Encoding.GetEncoding("Shift-JIS"))
+                '内容を一行ずつ読み込む
+                Dim line As String = reader.ReadLine()
 
 
-            While Not IsNothing(line)
+                While Not IsNothing(line)
 
 
-                ' The first column is the code to match and the second is its replacement. Quotes
-                ' are stripped from each field after splitting.
-                itemnum = line.Split(",")
-                beforitemnum = itemnum(0)
-                beforitemnum = beforitemnum.Replace("""", "")
-                ' The first matching line wins. With no match, aftercode keeps its previous value.
-                If beforitemnum = beforcode Then
-                    afteritemnum = itemnum(1)
-                    afteritemnum = afteritemnum.Replace("""", "")
-                    aftercode = afteritemnum
-                    Exit While
-                End If
+                    ' The first column is the code to match and the second is its replacement. Quotes
+                    ' are stripped from each field after splitting.
+                    itemnum = line.Split(",")
+                    beforitemnum = itemnum(0)
+                    beforitemnum = beforitemnum.Replace("""", "")
+                    ' The first matching line wins. With no match, aftercode keeps its previous value.
+                    If beforitemnum = beforcode Then
+                        afteritemnum = itemnum(1)
+                        afteritemnum = afteritemnum.Replace("""", "")
+                        aftercode = afteritemnum
+                        Exit While
+                    End If
 
-                '次の行へにうつる
-                line = reader.ReadLine()
+                    '次の行へにうつる
+                    line = reader.ReadLine()
 
-            End While
+                End While
 
-            '閉じる
-            reader.Close()
+                '閉じる
+            End Using
         Else
 
         End If

@@ -174,12 +174,12 @@ Partial Public Class Form1
                 Next
             End If
             Dim kanouP As String
-            Dim int_val As Integer
+            Dim int_val As Decimal
             If kouji(0).SelectNodes("契約金額").Count <> 0 Then
                 kanouP = kouji(0).Item("契約金額").InnerText
-                ' If the text is not an integer within Int32 range, Parse throws. int_val then
-                ' keeps 0, and the row shows zero as currency.
-                int_val = Integer.Parse(kanouP)
+                ' If the text is not a number, Parse throws. int_val then keeps 0, and the row
+                ' shows zero as currency.
+                int_val = Decimal.Parse(kanouP)
                 ' "C" uses the current culture. Under a Japanese culture, 12345000 shows as
                 ' "¥12,345,000".
                 hyoukouji.Rows.Add("契", "約金額", int_val.ToString("C"))
@@ -313,19 +313,19 @@ Partial Public Class Form1
                 hyoukouji.Rows.Add("施", "設基準点経度", "-")
             End If
             ' This converts decimal degrees to a digit string of degrees, minutes and seconds. The
-            ' strings are converted to Double for the arithmetic, and + between strings
-            ' concatenates. For example, 35.6812 gives 35, then 0.6812×60 = 40.872 gives "40",
+            ' strings are converted to Decimal for the arithmetic, so no binary fraction drops a
+            ' minute, and + between strings concatenates. For example, 35.6812 gives 35, then 0.6812×60 = 40.872 gives "40",
             ' then 0.872×60 = 52.32 gives "52", so the result is "354052". Seconds are truncated,
             ' not rounded. The degrees part has no padding, so it is two or three digits.
             keido_do = Int(keido_str)
-            keido_bu = Format(Int((keido_str - keido_do) * 60), "00")
-            keido_hun = Format(Int(((keido_str - keido_do) * 60 - keido_bu) * 60), "00")
+            keido_bu = Format(Int((CDec(keido_str) - CDec(keido_do)) * 60), "00")
+            keido_hun = Format(Int(((CDec(keido_str) - CDec(keido_do)) * 60 - CDec(keido_bu)) * 60), "00")
             keido = keido_do + keido_bu + keido_hun
             ' If the latitude element is absent, ido_str stays empty and the numeric conversion
             ' fails. The error handler then skips those statements.
             ido_do = Int(ido_str)
-            ido_bu = Format(Int((ido_str - ido_do) * 60), "00")
-            ido_hun = Format(Int(((ido_str - ido_do) * 60 - ido_bu) * 60), "00")
+            ido_bu = Format(Int((CDec(ido_str) - CDec(ido_do)) * 60), "00")
+            ido_hun = Format(Int(((CDec(ido_str) - CDec(ido_do)) * 60 - CDec(ido_bu)) * 60), "00")
             ido = ido_do + ido_bu + ido_hun
             '地図情報確認
             Button3.Visible = True

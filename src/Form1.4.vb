@@ -292,7 +292,7 @@ Partial Public Class Form1
 
         ' With no 図面情報 elements, the grid is never added to the panel, and Button2, tlp3 and
         ' actcon are left as they were.
-        If n.Count = 0 Then Exit Sub
+        If n.Count = 0 Then Me.ResumeLayout(False) : Exit Sub
 
         ' AllowUserToAddRows is False, so Rows(i) is always the row just added for element i.
         For i = 0 To n.Count - 1
@@ -350,7 +350,7 @@ Partial Public Class Form1
                 ' Sizes use 1000 bytes per KB, rounded by the format. For example, 1,536,499 bytes
                 ' shows "1,536 KB".
                 fileSizek = fileSize / 1000
-                zumen.Rows(i).Cells(2).Value = CStr(Format(fileSizek, "#,#") & " KB")
+                zumen.Rows(i).Cells(2).Value = CStr(Format(fileSizek, "#,0") & " KB")
 
                 'ファイル形式
                 Dim aExt As String

@@ -302,7 +302,7 @@ Partial Public Class Form1
         Dim ret As String = CStr(fsize / 1000)
 
         ' This uses 1000 bytes per KB and rounds. For example, 1234567 bytes gives "1,235 KB".
-        ret = Format(fsize / 1000, "#,#") & " KB"
+        ret = Format(fsize / 1000, "#,0") & " KB"
 
         layer.Rows.Add("LAYERL_S.PDF", ret, lfile)
 

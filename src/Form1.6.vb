@@ -203,6 +203,7 @@ Partial Public Class Form1
         Dim dblFileSize As Double
         'XMLファイルから取得したノードを、リストの上から順番に処理をする
         If xmlNodes.Count = 0 Then
+            ResumeLayout(False)
             Exit Sub
         End If
         For i = 0 To xmlNodes.Count - 1
@@ -234,9 +235,9 @@ Partial Public Class Form1
             If System.IO.File.Exists(confirmValue) = True Then
                 lngFileSize = objInfo.Length
                 ' Divides by 1000, not 1024. For example, 1,536,000 bytes shows as "1,536 KB". A
-                ' value below 0.5 rounds to zero, and "#,#" prints no digits for it.
+                ' value below 0.5 rounds to zero and shows "0 KB".
                 dblFileSize = lngFileSize / 1000
-                meet.Rows.Item(i).Cells(2).Value = Format(dblFileSize, "#,#") & " KB"
+                meet.Rows.Item(i).Cells(2).Value = Format(dblFileSize, "#,0") & " KB"
             Else
                 meet.Rows.Item(i).Cells(2).Value = "-"
             End If
@@ -479,8 +480,8 @@ Partial Public Class Form1
                 Dim orgpath As String
                 Dim highance As String
                 For i = 0 To xmlNodes(hit1).SelectNodes("資料オリジナルファイル情報").Count - 1
-                    konchan = xmlNodes(hit1).SelectNodes("資料オリジナルファイル情報").Item(i).SelectNodes("資料オリジナルファイル名").Item(0).InnerText
-                    orgcon = xmlNodes(hit1).SelectNodes("資料オリジナルファイル情報").Item(i).SelectNodes("資料オリジナルファイル名").Item(0).InnerText
+                    konchan = If(xmlNodes(hit1).SelectNodes("資料オリジナルファイル情報").Item(i).SelectNodes("資料オリジナルファイル名").Item(0)?.InnerText, "-")
+                    orgcon = If(xmlNodes(hit1).SelectNodes("資料オリジナルファイル情報").Item(i).SelectNodes("資料オリジナルファイル名").Item(0)?.InnerText, "-")
                     ' Only the last three characters are compared. An exact "XLS", "DOC" or "JTD"
                     ' maps to a name, and anything else is shown as it is. For example, "A.XLSX"
                     ' shows "LSX".

@@ -195,6 +195,7 @@ Partial Public Class Form1
         ' With no 資料情報 the method ends here. This happens before the grid is added to
         ' TableLayoutPanel5 and before Button2, tlp5 and actcon are set.
         If elems.Count = 0 Then
+            Me.ResumeLayout(False)
             Exit Sub
         End If
 
@@ -239,9 +240,9 @@ Partial Public Class Form1
                 Dim fls_kb As Double
                 fls = fk.Length
                 ' Sizes use 1000 bytes per KB, so 1,536,000 bytes shows as "1,536 KB". A value
-                ' that rounds to zero, such as 400 bytes, prints no digits and shows only " KB".
+                ' that rounds to zero, such as 400 bytes, shows "0 KB".
                 fls_kb = (fls / 1000)
-                plan.Rows(i).Cells(2).Value = Format(fls_kb, "#,#") & " KB"                 'ファイルサイズ
+                plan.Rows(i).Cells(2).Value = Format(fls_kb, "#,0") & " KB"                 'ファイルサイズ
             Else
                 plan.Rows(i).Cells(2).Value = "-"
             End If
@@ -508,8 +509,8 @@ Partial Public Class Form1
             Else
                 For j = 0 To elems2(rows).SelectNodes("資料オリジナルファイル情報").Count - 1
 
-                    o_file = elems2(rows).SelectNodes("資料オリジナルファイル情報").Item(j).SelectNodes("資料オリジナルファイル名").Item(0).InnerText
-                    o_gr = elems2(rows).SelectNodes("資料オリジナルファイル情報").Item(j).SelectNodes("資料オリジナルファイル名").Item(0).InnerText
+                    o_file = If(elems2(rows).SelectNodes("資料オリジナルファイル情報").Item(j).SelectNodes("資料オリジナルファイル名").Item(0)?.InnerText, "-")
+                    o_gr = If(elems2(rows).SelectNodes("資料オリジナルファイル情報").Item(j).SelectNodes("資料オリジナルファイル名").Item(0)?.InnerText, "-")
 
                     '拡張子から作成ソフトウェアを判定
                     o_hantei = Microsoft.VisualBasic.Right(o_gr, 3)

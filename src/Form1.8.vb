@@ -191,9 +191,10 @@ Partial Public Class Form1
         End With
         sche.Columns.Add(column8)
         Dim memo As String
-        ' With no 資料情報 nodes, the method returns here. The grid is never added to the panel, and
-        ' ResumeLayout, Button2 and tlp6/actcon are not reached.
+        ' With no 資料情報 nodes, the method resumes layout and returns here. The grid is never added
+        ' to the panel, and Button2 and tlp6/actcon are not reached.
         If nodelist.Count = 0 Then
+            Me.ResumeLayout(False)
             Exit Sub
         End If
         For s = 0 To nodelist.Count - 1
@@ -227,10 +228,9 @@ Partial Public Class Form1
             If System.IO.File.Exists(memo) Then
                 Dim fs As Long = finfo.Length
                 ' Size is divided by 1000, not 1024. For example, 1,234,567 bytes gives 1234.567
-                ' and shows "1,235 KB". Files under 500 bytes round to zero, which "#,#" prints as
-                ' empty, so only " KB" is shown.
+                ' and shows "1,235 KB". Files under 500 bytes round to zero and show "0 KB".
                 Dim fsa As Double = fs / (1000)
-                sche.Rows(s).Cells(2).Value = Format(fsa, "#,#") & " KB"
+                sche.Rows(s).Cells(2).Value = Format(fsa, "#,0") & " KB"
             Else
                 sche.Rows(s).Cells(2).Value = "-"
             End If

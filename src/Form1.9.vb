@@ -187,8 +187,8 @@ Partial Public Class Form1
             Else
                 Dim i As Integer
                 For i = 0 To XmlDocList(cellse).SelectNodes("資料オリジナルファイル情報").Count - 1
-                    atfile = XmlDocList(cellse).SelectNodes("資料オリジナルファイル情報").Item(i).SelectNodes("資料オリジナルファイル名").Item(0).InnerText
-                    ogup = XmlDocList(cellse).SelectNodes("資料オリジナルファイル情報").Item(i).SelectNodes("資料オリジナルファイル名").Item(0).InnerText
+                    atfile = If(XmlDocList(cellse).SelectNodes("資料オリジナルファイル情報").Item(i).SelectNodes("資料オリジナルファイル名").Item(0)?.InnerText, "-")
+                    ogup = If(XmlDocList(cellse).SelectNodes("資料オリジナルファイル情報").Item(i).SelectNodes("資料オリジナルファイル名").Item(0)?.InnerText, "-")
                     ' The type comes from the last three characters of the name. "A.XLS" gives
                     ' "XLS" and is shown as "EXCEL". Any other ending, such as "PDF", is shown as
                     ' it is.

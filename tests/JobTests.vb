@@ -30,7 +30,7 @@ Public Class JobTests
         Dim table As DataGridView = Grid(form, "工事情報", "")
         Assert.Equal("舗装工", Row(table, "工種1"))
         Assert.Equal("排水工", Row(table, "工種2"))
-        Assert.Equal(12345000.ToString("C"), Row(table, "契約金額"))
+        Assert.Equal(2500000000D.ToString("C"), Row(table, "契約金額"))
         Assert.Equal("A棟", Row(table, "名称"))
         Assert.Equal("メモ", Row(table, "予備"))
         Dim plan As DataGridView = Grid(form, "施工計画書")
@@ -48,6 +48,7 @@ Public Class JobTests
         Assert.Equal("測量業務", Ctl(Of TextBox)(form, "TextBox1").Text)
         Assert.Equal({"業務情報", "資料", "図面"}, TabTexts(form))
         Assert.Equal("測量業務", Row(Grid(form, "業務情報", ""), "業務名称"))
+        Assert.Equal(3000000000D.ToString("C"), Row(Grid(form, "業務情報", ""), "契約金額"))
         Assert.Equal({"3 KB"}, Cells(Grid(form, "資料"), 2))
         Assert.Equal({"位置図"}, Cells(Grid(form, "図面", "図面名称"), 1))
     End Sub
@@ -61,6 +62,9 @@ Public Class JobTests
         Drop(form, Path.Combine(Path.GetDirectoryName(index), "DRAWINGF", "DRAWINGF.XML"))
         Assert.Equal({"完成図面"}, TabTexts(form))
         Assert.Equal({"LAYERL_S.PDF"}, Cells(Grid(form, "完成図面", "レイヤリスト"), 0))
+        Drop(form, PutXml(Path.Combine(NewDir(), "DRAWING.XML"), ""))
+        Assert.Equal({"図面"}, TabTexts(form))
+        Assert.True(LaysOut(form))
     End Sub
 
     <Fact>

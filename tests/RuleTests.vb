@@ -1,7 +1,7 @@
 Imports System.Reflection
 Imports 電子納品閲覧ツール
 
-''' <summary>The rules the jobs rest on: the folder checks, the ☆/★ marks and the KB sizes of every list.</summary>
+''' <summary>The rules the jobs rest on: the folder checks, the ☆/★ marks, the KB sizes and the drawing of every list.</summary>
 Public Class RuleTests
 
     <Theory>
@@ -18,21 +18,31 @@ Public Class RuleTests
     Public Sub EveryListMarksSizesAndFindsItsEntries(element As String, folder As String, page As String)
         Dim root As String = NewDir()
         Dim original As String = "<資料オリジナルファイル情報><資料オリジナルファイル名>O.XLS</資料オリジナルファイル名></資料オリジナルファイル情報>"
-        PutXml(Path.Combine(root, folder, folder & ".XML"),
-            Doc("D1", "F1.PDF", original) & Doc("D2", "F2.PDF", "<その他/>") & Doc("D3", "F3.PDF", "<その他/>" & original) & Doc("D4", "F4.PDF"))
+        Dim xml As String = PutXml(Path.Combine(root, folder, folder & ".XML"),
+            Doc("D1", "F1.PDF", original) & Doc("D2", "F2.PDF", "<その他/>") & Doc("D3", "F3.PDF", "<その他/>" & original) & Doc("D4", "F4.PDF") &
+            Doc("D5", "F5.PDF", "<資料オリジナルファイル情報/>"))
         PutBytes(Path.Combine(root, folder, "F1.PDF"), 1536000)
         PutBytes(Path.Combine(root, folder, "F2.PDF"), 1499)
-        Dim index As String = If(folder = "REPORT", "INDEX_D.XML", "INDEX_C.XML")
-        Dim form As Form1 = Open(PutXml(Path.Combine(root, index), "<基礎情報><" & element & ">" & folder & "</" & element & "></基礎情報>"))
+        PutBytes(Path.Combine(root, folder, "F5.PDF"), 0)
+        Dim index As String = PutXml(Path.Combine(root, If(folder = "REPORT", "INDEX_D.XML", "INDEX_C.XML")), "<基礎情報><" & element & ">" & folder & "</" & element & "></基礎情報>")
+        Dim form As Form1 = Open(index)
         Dim list As DataGridView = Grid(form, page)
-        Assert.Equal({"1,536 KB", "1 KB", "-", "-"}, Cells(list, 2))
-        Assert.Equal({"★", "☆", "☆ ★", ""}, Cells(list, 8))
+        Assert.Equal({"1,536 KB", "1 KB", "-", "-", "0 KB"}, Cells(list, 2))
+        Assert.Equal({"★", "☆", "☆ ★", "", "★"}, Cells(list, 8))
+        Assert.NotEqual(0, Ink(list, 1, 0))
         Click(list, "詳細情報表示", 2)
         Assert.Equal("資料名称：D3", Last(Of Form3)().Label1.Text)
         Assert.Equal("F3.PDF", Row(Last(Of Form3)().DataGridView2, "ファイル名"))
         Click(list, "オリジナルで開く", 2)
         Assert.Equal({"O.XLS", "EXCEL"}, {Last(Of Form2)().DataGridView1(0, 0).Value, Last(Of Form2)().DataGridView1(1, 0).Value})
         Assert.EndsWith(folder & "\ORG\O.XLS", CStr(Last(Of Form2)().DataGridView1(2, 0).Value))
+        ' An original without its file name is listed with a dash.
+        Click(list, "オリジナルで開く", 4)
+        Assert.Equal({"-", "-"}, {Last(Of Form2)().DataGridView1(0, 0).Value, Last(Of Form2)().DataGridView1(1, 0).Value})
+        ' After a folder index that lists nothing, the window still follows its size.
+        PutXml(xml, "")
+        Drop(form, index)
+        Assert.True(LaysOut(form))
     End Sub
 
     <Theory>

@@ -116,6 +116,25 @@ Module Ui
         Raise(grid, "OnCellMouseClick", New DataGridViewCellMouseEventArgs(grid.Columns(column).Index, row, 0, 0, New MouseEventArgs(button, 1, 0, 0, 0)))
     End Sub
 
+    ''' <summary>How many pixels inside a cell differ from its background, as the grid draws it on its tab.</summary>
+    Function Ink(grid As DataGridView, column As Integer, row As Integer) As Integer
+        CType(grid.Parent.Parent.Parent, TabControl).SelectedTab = CType(grid.Parent.Parent, TabPage)
+        Using picture As New Bitmap(grid.Width, grid.Height)
+            grid.DrawToBitmap(picture, New Rectangle(Point.Empty, grid.Size))
+            Dim cell As Rectangle = grid.GetCellDisplayRectangle(column, row, False)
+            cell.Inflate(-2, -2)
+            Dim back As Color = picture.GetPixel(cell.Left, cell.Top)
+            Return (From x In Enumerable.Range(cell.Left, cell.Width) From y In Enumerable.Range(cell.Top, cell.Height) Where picture.GetPixel(x, y) <> back).Count()
+        End Using
+    End Function
+
+    ''' <summary>Whether the window still lays out its controls: the panel below the buttons follows a wider window.</summary>
+    Function LaysOut(form As Form1) As Boolean
+        Dim before As Integer = form.TableLayoutPanel1.Width
+        form.Width += 100
+        Return form.TableLayoutPanel1.Width = before + 100
+    End Function
+
     Function Last(Of T As Form)() As T
         Return Application.OpenForms.OfType(Of T)().LastOrDefault()
     End Function
