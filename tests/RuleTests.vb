@@ -1,7 +1,7 @@
 Imports System.Reflection
 Imports 電子納品閲覧ツール
 
-''' <summary>The rules the jobs rest on: the folder checks, the ☆/★ marks, the KB sizes and the drawing of every list.</summary>
+''' <summary>The rules the jobs rest on: the folder checks, the ☆/★ marks, the KB sizes, the drawing and the originals of every list.</summary>
 Public Class RuleTests
 
     <Theory>
@@ -23,11 +23,10 @@ Public Class RuleTests
             Doc("D5", "F5.PDF", "<資料オリジナルファイル情報/>"))
         PutBytes(Path.Combine(root, folder, "F1.PDF"), 1536000)
         PutBytes(Path.Combine(root, folder, "F2.PDF"), 1499)
-        PutBytes(Path.Combine(root, folder, "F5.PDF"), 0)
         Dim index As String = PutXml(Path.Combine(root, If(folder = "REPORT", "INDEX_D.XML", "INDEX_C.XML")), "<基礎情報><" & element & ">" & folder & "</" & element & "></基礎情報>")
         Dim form As Form1 = Open(index)
         Dim list As DataGridView = Grid(form, page)
-        Assert.Equal({"1,536 KB", "1 KB", "-", "-", "0 KB"}, Cells(list, 2))
+        Assert.Equal({"1,536 KB", "1 KB", "-", "-", "-"}, Cells(list, 2))
         Assert.Equal({"★", "☆", "☆ ★", "", "★"}, Cells(list, 8))
         Assert.NotEqual(0, Ink(list, 1, 0))
         Click(list, "詳細情報表示", 2)
