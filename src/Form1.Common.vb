@@ -163,10 +163,8 @@ Partial Public Class Form1
             sfd.CheckPathExists = True
 
             If sfd.ShowDialog() = DialogResult.OK Then
-                Dim sourcefile As String = safile
-                Dim destfile As String = sfd.FileName
                 ' Overwrite is allowed here because OverwritePrompt has already asked the user.
-                System.IO.File.Copy(sourcefile, destfile, True)
+                System.IO.File.Copy(safile, sfd.FileName, True)
             End If
 
         Else

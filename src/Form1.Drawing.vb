@@ -310,7 +310,7 @@ Partial Public Class Form1
                 Else
                     Dim zumensum As String = n.Item(i).Item("図面総数").InnerText
                     ' For example, number 3 with total 12 shows "3/12".
-                    zumen.Rows(i).Cells(0).Value = CStr(zumennum & "/" & zumensum)
+                    zumen.Rows(i).Cells(0).Value = zumennum & "/" & zumensum
                 End If
             End If
 
@@ -350,7 +350,7 @@ Partial Public Class Form1
                 ' Sizes use 1000 bytes per KB, rounded by the format. For example, 1,536,499 bytes
                 ' shows "1,536 KB".
                 fileSizek = fileSize / 1000
-                zumen.Rows(i).Cells(2).Value = CStr(Format(fileSizek, "#,0") & " KB")
+                zumen.Rows(i).Cells(2).Value = Format(fileSizek, "#,0") & " KB"
 
                 'ファイル形式
                 Dim aExt As String

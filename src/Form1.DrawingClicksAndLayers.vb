@@ -114,7 +114,7 @@ Partial Public Class Form1
 
                     ' Each original-file entry adds up to two rows. A missing child is skipped
                     ' rather than shown as "-".
-                    For i As Integer = 0 To CInt(xnl(intdrawmei).SelectNodes("図面オリジナルファイル情報").Count - 1)
+                    For i As Integer = 0 To xnl(intdrawmei).SelectNodes("図面オリジナルファイル情報").Count - 1
                         If xnl(intdrawmei).SelectNodes("図面オリジナルファイル情報").Item(i).SelectNodes("図面オリジナルファイル名").Count = 0 Then
                         Else
                             frm3.DataGridView2.Rows.Add("フ", "ァイル名", xnl(intdrawmei).SelectNodes("図面オリジナルファイル情報").Item(i).SelectNodes("図面オリジナルファイル名").Item(0).InnerText)
@@ -144,7 +144,7 @@ Partial Public Class Form1
                     End If
                     If xnl(intdrawmei).SelectNodes("その他").Item(0).SelectNodes("予備").Count = 0 Then
                     Else
-                        For i As Integer = 0 To CInt(xnl(intdrawmei).SelectNodes("その他").Item(0).SelectNodes("予備").Count - 1)
+                        For i As Integer = 0 To xnl(intdrawmei).SelectNodes("その他").Item(0).SelectNodes("予備").Count - 1
                             frm3.DataGridView2.Rows.Add("予", "備", xnl(intdrawmei).SelectNodes("その他").Item(0).SelectNodes("予備").Item(i).InnerText)
                         Next
                     End If
@@ -299,7 +299,7 @@ Partial Public Class Form1
 
         Dim finfo As FileInfo = New FileInfo(lfile)
         Dim fsize As Long = finfo.Length
-        Dim ret As String = CStr(fsize / 1000)
+        Dim ret As String
 
         ' This uses 1000 bytes per KB and rounds. For example, 1234567 bytes gives "1,235 KB".
         ret = Format(fsize / 1000, "#,0") & " KB"
@@ -343,9 +343,7 @@ Partial Public Class Form1
         If (e.RowIndex >= 0) And (datagrid.Columns(e.ColumnIndex).Name = "レイヤリスト") Then
             Dim filepath As String
             ' The hidden ファイル名 column two places to the right holds the full path.
-            Dim datatmp As String = CStr(datagrid(e.ColumnIndex + 2, e.RowIndex).Value)
-
-            filepath = datatmp
+            filepath = CStr(datagrid(e.ColumnIndex + 2, e.RowIndex).Value)
 
             If File.Exists(filepath) Then
                 Try
@@ -375,8 +373,6 @@ Partial Public Class Form1
         If e.Button = Windows.Forms.MouseButtons.Right Then
 
             If (e.RowIndex >= 0) And (datagrid.Columns(e.ColumnIndex).Name = "レイヤリスト") Then
-                Dim datatmp As String = CStr(datagrid(e.ColumnIndex + 2, e.RowIndex).Value)
-
                 If Dir(openfile) = "INDEX_C.XML" Then
                     safile = (root & "\DRAWINGF\LAYERL_S.PDF")
                 ElseIf Dir(openfile) = "DRAWING.XML" Then

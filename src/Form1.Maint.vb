@@ -287,7 +287,7 @@ Partial Public Class Form1
         TableLayoutPanel11.Controls.Add(main)
         ' Passing False skips an immediate layout pass after the grid has been added.
         ResumeLayout(False)
-        TableLayoutPanel11.[Select]()
+        TableLayoutPanel11.Select()
         Button2.Visible = True              '版数選択ボタン
         'テーブルレイアウトパネル11にテキストを追加（戻る処理を行うために追加）
         tlp11 = mainfile

@@ -53,7 +53,7 @@ Partial Public Class Form1
         With meet
             'DataGridViewの列数を設定する
             .ColumnCount = 0
-            .ColumnHeadersBorderStyle = Windows.Forms.DataGridViewHeaderBorderStyle.[Single]
+            .ColumnHeadersBorderStyle = Windows.Forms.DataGridViewHeaderBorderStyle.Single
             .ColumnHeadersDefaultCellStyle.BackColor = Color.LightCyan
             .ColumnHeadersDefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
             .RowTemplate.Height = 30

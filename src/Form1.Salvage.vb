@@ -276,7 +276,7 @@ Partial Public Class Form1
                 key = len / 1000
                 '単位(変えたい場合は修正)
                 '(key = len / 1000, #,0は桁区切りカンマを表示、KBは単位)
-                salv.Rows(i).Cells(2).Value = CStr(Format(key, "#,0")) + " KB"
+                salv.Rows(i).Cells(2).Value = Format(key, "#,0") + " KB"
             Else
                 salv.Rows(i).Cells(2).Value = "-"
             End If
@@ -562,13 +562,8 @@ Partial Public Class Form1
                     'オリジナルファイル名
                     Dim OfilName As String
                     OfilName = If(nodeList2(num2).SelectNodes("資料オリジナルファイル情報").Item(p).SelectNodes("資料オリジナルファイル名").Item(0)?.InnerText, "-")
-                    'フォルダパス
-                    Dim ofiPath As String
-                    ' Holds the same 資料オリジナルファイル名 text as OfilName; it is used as a path relative
-                    ' to the ORG folder.
-                    ofiPath = If(nodeList2(num2).SelectNodes("資料オリジナルファイル情報").Item(p).SelectNodes("資料オリジナルファイル名").Item(0)?.InnerText, "-")
                     'ファイル名の拡張子抜き取り
-                    Dim ex As String = Microsoft.VisualBasic.Right(ofiPath, 3)
+                    Dim ex As String = Microsoft.VisualBasic.Right(OfilName, 3)
                     Dim ret1 As String
                     Select Case ex
                         Case "XLS"
@@ -583,14 +578,14 @@ Partial Public Class Form1
                     'オリジナルファイルのフォルダパス
                     Dim ofile As String
                     If (Dir(openfile, vbNormal) = "SALVAGE.XML") Then
-                        ofile = root + "\ORG\" + ofiPath
+                        ofile = root + "\ORG\" + OfilName
                     Else
                         ' Only this branch checks whether root already ends with a backslash,
                         ' which avoids a doubled separator before SALVAGE.
                         If Microsoft.VisualBasic.Right(root, 1) = "\" Then
-                            ofile = root + "SALVAGE\ORG\" + ofiPath
+                            ofile = root + "SALVAGE\ORG\" + OfilName
                         Else
-                            ofile = root + "\SALVAGE\ORG\" + ofiPath
+                            ofile = root + "\SALVAGE\ORG\" + OfilName
                         End If
                     End If
                     'ファイル名,拡張子,オリジナルのフォルダパス
