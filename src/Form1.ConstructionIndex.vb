@@ -173,16 +173,16 @@ Partial Public Class Form1
                     hyoukouji.Rows.Add("工", "法型式" + (i + 1).ToString, kouji(0).SelectNodes("工法型式").Item(i).InnerText)
                 Next
             End If
-            Dim kanouP As String
-            Dim int_val As Decimal
+            Dim kingaku_str As String
+            Dim kingaku As Decimal
             If kouji(0).SelectNodes("契約金額").Count <> 0 Then
-                kanouP = kouji(0).Item("契約金額").InnerText
-                ' If the text is not a number, Parse throws. int_val then keeps 0, and the row
+                kingaku_str = kouji(0).Item("契約金額").InnerText
+                ' If the text is not a number, Parse throws. kingaku then keeps 0, and the row
                 ' shows zero as currency.
-                int_val = Decimal.Parse(kanouP)
+                kingaku = Decimal.Parse(kingaku_str)
                 ' "C" uses the current culture. Under a Japanese culture, 12345000 shows as
                 ' "¥12,345,000".
-                hyoukouji.Rows.Add("契", "約金額", int_val.ToString("C"))
+                hyoukouji.Rows.Add("契", "約金額", kingaku.ToString("C"))
             Else
                 hyoukouji.Rows.Add("契", "約金額", "-")
             End If

@@ -226,11 +226,11 @@ Partial Public Class Form1
                 Dim fisize As Long
                 fisize = finane.Length
 
-                Dim fimega As Double
+                Dim fikb As Double
                 ' Sizes are in units of 1000 bytes and rounded by "#,0": 1,234,567 bytes gives
                 ' "1,235 KB". Below 0.5 KB, including empty files, it shows "0 KB".
-                fimega = fisize / 1000
-                insp.Rows(cnt10).Cells(2).Value = Format(fimega, "#,0") & " KB"
+                fikb = fisize / 1000
+                insp.Rows(cnt10).Cells(2).Value = Format(fikb, "#,0") & " KB"
             Else
                 insp.Rows(cnt10).Cells(2).Value = "-"
             End If

@@ -241,12 +241,12 @@ Partial Public Class Form1
             Dim fi As FileInfo = New FileInfo(open)
             If File.Exists(open) Then
                 Dim size As Long
-                Dim savesa As Double
+                Dim sizekb As Double
                 size = fi.Length    'ファイルサイズ
                 ' Decimal kilobytes: 1,536,000 bytes gives "1,536 KB", and 1,499 bytes rounds to
                 ' "1 KB". Under 500 bytes it shows "0 KB".
-                savesa = size / 1000 'ファイルサイズ
-                mate.Rows(i).Cells(2).Value = Format(savesa, "#,0") + " KB"
+                sizekb = size / 1000 'ファイルサイズ
+                mate.Rows(i).Cells(2).Value = Format(sizekb, "#,0") + " KB"
             Else
                 mate.Rows(i).Cells(2).Value = "-"
             End If
@@ -351,9 +351,9 @@ Partial Public Class Form1
         End If
 
         If e.RowIndex >= 0 And dgv.Columns(e.ColumnIndex).Name = "詳細情報表示" Then
-            Dim form0311 As New Form3
+            Dim frm3 As New Form3
             ' 詳細情報表示 is column 7, and 7 - 6 = 1 is 資料名称.
-            form0311.Label1.Text = "資料名称：" + dgv.Item(e.ColumnIndex - 6, e.RowIndex).Value
+            frm3.Label1.Text = "資料名称：" + dgv.Item(e.ColumnIndex - 6, e.RowIndex).Value
             Dim xmlDoc As New XmlDocument
             Dim nodeList As XmlNodeList
             Dim i As Integer
@@ -365,25 +365,25 @@ Partial Public Class Form1
             If nodeList(i).SelectNodes("資料ファイル名").Count = 0 Then
                 ' Each label is split over the first two cells, with its first character alone in
                 ' column 0.
-                form0311.DataGridView2.Rows.Add("フ", "ァイル名", "-")
+                frm3.DataGridView2.Rows.Add("フ", "ァイル名", "-")
             Else
-                form0311.DataGridView2.Rows.Add("フ", "ァイル名", nodeList(i)("資料ファイル名").InnerText)
+                frm3.DataGridView2.Rows.Add("フ", "ァイル名", nodeList(i)("資料ファイル名").InnerText)
             End If
             If nodeList(i).SelectNodes("資料副題").Count = 0 Then
             Else
-                form0311.DataGridView2.Rows.Add("資", "料副題", nodeList(i)("資料副題").InnerText)
+                frm3.DataGridView2.Rows.Add("資", "料副題", nodeList(i)("資料副題").InnerText)
             End If
             If nodeList(i).SelectNodes("資料ファイル作成ソフトウェア名").Count = 0 Then
-                form0311.DataGridView2.Rows.Add("作", "成ソフトウェア名", "-")
+                frm3.DataGridView2.Rows.Add("作", "成ソフトウェア名", "-")
             Else
-                form0311.DataGridView2.Rows.Add("作", "成ソフトウェア名", nodeList(i)("資料ファイル作成ソフトウェア名").InnerText)
+                frm3.DataGridView2.Rows.Add("作", "成ソフトウェア名", nodeList(i)("資料ファイル作成ソフトウェア名").InnerText)
             End If
             If nodeList(i).SelectNodes("その他").Count = 0 Then
             Else
-                form0311.DataGridView2.Rows.Add("そ", "の他", "")
+                frm3.DataGridView2.Rows.Add("そ", "の他", "")
                 ' RowCount - 1 is the heading row just added, styled SeaShell as a section header.
-                Dim row As Integer = form0311.DataGridView2.RowCount
-                With form0311.DataGridView2
+                Dim row As Integer = frm3.DataGridView2.RowCount
+                With frm3.DataGridView2
                     .Rows(row - 1).DefaultCellStyle.BackColor = Color.SeaShell
                     .Rows(row - 1).DefaultCellStyle.SelectionBackColor = Color.SeaShell
                     .Rows(row - 1).DefaultCellStyle.SelectionForeColor = Color.Black
@@ -391,21 +391,21 @@ Partial Public Class Form1
                 ' Only the first その他 element is read, but every 予備 under it is listed.
                 If nodeList(i).SelectNodes("その他").Item(0).SelectNodes("受注者説明文").Count = 0 Then
                 Else
-                    form0311.DataGridView2.Rows.Add("受", "注者説明文", nodeList(i).SelectNodes("その他").Item(0).SelectNodes("受注者説明文").Item(0).InnerText)
+                    frm3.DataGridView2.Rows.Add("受", "注者説明文", nodeList(i).SelectNodes("その他").Item(0).SelectNodes("受注者説明文").Item(0).InnerText)
                 End If
                 If nodeList(i).SelectNodes("その他").Item(0).SelectNodes("予備").Count = 0 Then
                 Else
                     For j As Integer = 0 To nodeList(i).SelectNodes("その他").Item(0).SelectNodes("予備").Count - 1
-                        form0311.DataGridView2.Rows.Add("予", "備", nodeList(i).SelectNodes("その他").Item(0).SelectNodes("予備").Item(j).InnerText)
+                        frm3.DataGridView2.Rows.Add("予", "備", nodeList(i).SelectNodes("その他").Item(0).SelectNodes("予備").Item(j).InnerText)
                     Next
 
                 End If
             End If
             If nodeList(i).SelectNodes("資料オリジナルファイル情報").Count = 0 Then
             Else
-                form0311.DataGridView2.Rows.Add("オ", "リジナルファイル情報", "")
-                Dim row2 As Integer = form0311.DataGridView2.RowCount
-                With form0311.DataGridView2
+                frm3.DataGridView2.Rows.Add("オ", "リジナルファイル情報", "")
+                Dim row2 As Integer = frm3.DataGridView2.RowCount
+                With frm3.DataGridView2
                     .Rows(row2 - 1).DefaultCellStyle.BackColor = Color.SeaShell
                     .Rows(row2 - 1).DefaultCellStyle.SelectionBackColor = Color.SeaShell
                     .Rows(row2 - 1).DefaultCellStyle.SelectionForeColor = Color.Black
@@ -418,46 +418,46 @@ Partial Public Class Form1
                     Dim kk As String
                     kk = k.ToString
 
-                    form0311.DataGridView2.Rows.Add("オ", "リジナルファイル " + kk, "")
-                    Dim row3 As Integer = form0311.DataGridView2.RowCount
-                    form0311.DataGridView2.Item(2, row3 - 1).Style.BackColor = Color.LightYellow
-                    form0311.DataGridView2.Item(2, row3 - 1).Style.SelectionBackColor = Color.LightYellow
+                    frm3.DataGridView2.Rows.Add("オ", "リジナルファイル " + kk, "")
+                    Dim row3 As Integer = frm3.DataGridView2.RowCount
+                    frm3.DataGridView2.Item(2, row3 - 1).Style.BackColor = Color.LightYellow
+                    frm3.DataGridView2.Item(2, row3 - 1).Style.SelectionBackColor = Color.LightYellow
 
                     If nodeList(i).SelectNodes("資料オリジナルファイル情報").Item(j).SelectNodes("資料オリジナルファイル名").Count = 0 Then
-                        form0311.DataGridView2.Rows.Add("", "ファイル名", "-")
-                        Dim row4 As Integer = form0311.DataGridView2.RowCount
-                        form0311.DataGridView2.Item(1, row4 - 1).Style.BackColor = Color.Orange
-                        form0311.DataGridView2.Item(1, row4 - 1).Style.SelectionBackColor = Color.Orange
+                        frm3.DataGridView2.Rows.Add("", "ファイル名", "-")
+                        Dim row4 As Integer = frm3.DataGridView2.RowCount
+                        frm3.DataGridView2.Item(1, row4 - 1).Style.BackColor = Color.Orange
+                        frm3.DataGridView2.Item(1, row4 - 1).Style.SelectionBackColor = Color.Orange
                     Else
-                        form0311.DataGridView2.Rows.Add("", "ファイル名", nodeList(i).SelectNodes("資料オリジナルファイル情報").Item(j).SelectNodes("資料オリジナルファイル名").Item(0).InnerText)
-                        Dim row4 As Integer = form0311.DataGridView2.RowCount
-                        form0311.DataGridView2.Item(1, row4 - 1).Style.BackColor = Color.Orange
-                        form0311.DataGridView2.Item(1, row4 - 1).Style.SelectionBackColor = Color.Orange
+                        frm3.DataGridView2.Rows.Add("", "ファイル名", nodeList(i).SelectNodes("資料オリジナルファイル情報").Item(j).SelectNodes("資料オリジナルファイル名").Item(0).InnerText)
+                        Dim row4 As Integer = frm3.DataGridView2.RowCount
+                        frm3.DataGridView2.Item(1, row4 - 1).Style.BackColor = Color.Orange
+                        frm3.DataGridView2.Item(1, row4 - 1).Style.SelectionBackColor = Color.Orange
                     End If
 
                     If nodeList(i).SelectNodes("資料オリジナルファイル情報").Item(j).SelectNodes("資料オリジナルファイル作成ソフトウェア名").Count = 0 Then
-                        form0311.DataGridView2.Rows.Add("", "作成ソフト", "-")
-                        Dim row4 As Integer = form0311.DataGridView2.RowCount
-                        form0311.DataGridView2.Item(1, row4 - 1).Style.BackColor = Color.Orange
-                        form0311.DataGridView2.Item(1, row4 - 1).Style.SelectionBackColor = Color.Orange
+                        frm3.DataGridView2.Rows.Add("", "作成ソフト", "-")
+                        Dim row4 As Integer = frm3.DataGridView2.RowCount
+                        frm3.DataGridView2.Item(1, row4 - 1).Style.BackColor = Color.Orange
+                        frm3.DataGridView2.Item(1, row4 - 1).Style.SelectionBackColor = Color.Orange
                     Else
 
-                        form0311.DataGridView2.Rows.Add("", "作成ソフト", nodeList(i).SelectNodes("資料オリジナルファイル情報").Item(j).SelectNodes("資料オリジナルファイル作成ソフトウェア名").Item(0).InnerText)
-                        Dim row4 As Integer = form0311.DataGridView2.RowCount
-                        form0311.DataGridView2.Item(1, row4 - 1).Style.BackColor = Color.Orange
-                        form0311.DataGridView2.Item(1, row4 - 1).Style.SelectionBackColor = Color.Orange
+                        frm3.DataGridView2.Rows.Add("", "作成ソフト", nodeList(i).SelectNodes("資料オリジナルファイル情報").Item(j).SelectNodes("資料オリジナルファイル作成ソフトウェア名").Item(0).InnerText)
+                        Dim row4 As Integer = frm3.DataGridView2.RowCount
+                        frm3.DataGridView2.Item(1, row4 - 1).Style.BackColor = Color.Orange
+                        frm3.DataGridView2.Item(1, row4 - 1).Style.SelectionBackColor = Color.Orange
                     End If
 
                 Next
 
             End If
-            form0311.Show()
+            frm3.Show()
         End If
 
         If e.RowIndex >= 0 And dgv.Columns(e.ColumnIndex).Name = "オリジナルで開く" Then
-            Dim form0312 As New Form2
+            Dim frm2 As New Form2
             ' オリジナルで開く is column 9, and 9 - 8 = 1 is 資料名称.
-            form0312.Label3.Text = dgv.Item(e.ColumnIndex - 8, e.RowIndex).Value
+            frm2.Label3.Text = dgv.Item(e.ColumnIndex - 8, e.RowIndex).Value
 
             Dim xmlDoc As New XmlDocument
             Dim nodeList As XmlNodeList
@@ -469,7 +469,7 @@ Partial Public Class Form1
 
             ' Entries without original files show a single message row instead of a file list.
             If nodeList(ii).SelectNodes("資料オリジナルファイル情報").Count = 0 Then
-                form0312.DataGridView1.Rows.Add("オリジナルファイル情報がありません", "", "")
+                frm2.DataGridView1.Rows.Add("オリジナルファイル情報がありません", "", "")
             Else
 
                 For j As Integer = 0 To nodeList(ii).SelectNodes("資料オリジナルファイル情報").Count - 1
@@ -509,12 +509,12 @@ Partial Public Class Form1
 
                     ' Column 0 and column 2 both derive from the same 資料オリジナルファイル名 text. Column 2
                     ' holds the full path built above.
-                    form0312.DataGridView1.Rows.Add(filename, operate, openma)
+                    frm2.DataGridView1.Rows.Add(filename, operate, openma)
                 Next
 
             End If
 
-            form0312.Show()
+            frm2.Show()
 
         End If
 

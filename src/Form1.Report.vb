@@ -220,7 +220,7 @@ Partial Public Class Form1
         Dim report_count As Integer '行カウント用
         Dim fileInfo As System.IO.FileInfo 'リポート用ルート設定対応
         Dim filed As String 'リポート用ルート設定対応
-        Dim filegb As Long
+        Dim filebyte As Long
         Dim filesize As Double
 
         For report_count = 0 To nlistreport.Count - 1
@@ -251,11 +251,11 @@ Partial Public Class Form1
             End If
             fileInfo = New FileInfo(filed)
             If File.Exists(filed) Then
-                filegb = fileInfo.Length 'ファイルのデータ量
+                filebyte = fileInfo.Length 'ファイルのデータ量
                 ' Divides by 1000, not 1024. For example, 2,500,000 bytes gives 2500 and shows
                 ' "2,500 KB", and 1,499 bytes shows "1 KB". Files under 500 bytes round to zero,
                 ' which shows "0 KB".
-                filesize = filegb / 1000.0 'Byteから1000.0の除算をしてKBに変更
+                filesize = filebyte / 1000.0 'Byteから1000.0の除算をしてKBに変更
                 report.Rows(report_count).Cells(2).Value = Format(filesize, "#,0") & " KB"
             Else
                 report.Rows(report_count).Cells(2).Value = "-"
@@ -449,18 +449,18 @@ Partial Public Class Form1
             menue.Show()
         End If
 
-        Dim hash As Form2
+        Dim orgform As Form2
         If e.RowIndex >= 0 And dgv.Columns(e.ColumnIndex).Name = "オリジナルで開く" Then
-            hash = New Form2
+            orgform = New Form2
             ' The button column is 9, so 9 - 8 reads column 1, 資料名称.
-            hash.Label3.Text = dgv(e.ColumnIndex - 8, e.RowIndex).Value
+            orgform.Label3.Text = dgv(e.ColumnIndex - 8, e.RowIndex).Value
             Dim docreport As New XmlDocument() 'XMLファイルを扱うための下準備
             Dim nlistreport As XmlNodeList 'XMLファイルを扱うための下準備
             Dim iden As Integer = report.Rows(e.RowIndex).Cells(10).Value
             docreport.Load(repofile)
             nlistreport = docreport.GetElementsByTagName("資料情報")
             If nlistreport.Item(iden).SelectNodes("資料オリジナルファイル情報").Count = 0 Then
-                hash.DataGridView1.Rows.Add("オリジナルファイル情報がありません", "", "")
+                orgform.DataGridView1.Rows.Add("オリジナルファイル情報がありません", "", "")
             Else
                 Dim orgname As String 'オリジナルファイル名;2010/10/15追加
                 Dim orgtype As String 'オリジナルファイルの種類;2010/10/18追加
@@ -501,10 +501,10 @@ Partial Public Class Form1
 
                     ' Columns are name, type label and full path. The path is only shown here and
                     ' is not checked for existence.
-                    hash.DataGridView1.Rows.Add(orgname, orgtype, orgpass)
+                    orgform.DataGridView1.Rows.Add(orgname, orgtype, orgpass)
                 Next
             End If
-            hash.Show()
+            orgform.Show()
         End If
     End Sub
 

@@ -266,17 +266,17 @@ Partial Public Class Form1
             Dim fi As New System.IO.FileInfo(d)
 
             Dim len As Long  'ファイルの大きさを表すデータ型
-            Dim key As Double
+            Dim kbsize As Double
             'ファイルの存在チェック
             If System.IO.File.Exists(d) Then
                 'ファイルの大きさ（byte）を取得する
                 len = fi.Length
                 ' Sizes are divided by 1000, not 1024, so 1,234,567 bytes gives 1234.567 and shows
                 ' as "1,235 KB". A file under 500 bytes rounds to zero and shows "0 KB".
-                key = len / 1000
+                kbsize = len / 1000
                 '単位(変えたい場合は修正)
-                '(key = len / 1000, #,0は桁区切りカンマを表示、KBは単位)
-                salv.Rows(i).Cells(2).Value = Format(key, "#,0") + " KB"
+                '(kbsize = len / 1000, #,0は桁区切りカンマを表示、KBは単位)
+                salv.Rows(i).Cells(2).Value = Format(kbsize, "#,0") + " KB"
             Else
                 salv.Rows(i).Cells(2).Value = "-"
             End If

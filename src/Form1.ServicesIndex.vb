@@ -15,7 +15,7 @@ Partial Public Class Form1
         Dim esekiStart, esekiEnd As System.Xml.XmlNodeList
         Dim i As Integer
         Dim syutyu As String
-        Dim syutyuLeng As Decimal
+        Dim syutyuKingaku As Decimal
         Dim syutyudo, syutyug, sindo, sinkei, syutyudosyosu, syutyudokeiku, sindokeisu, sinkeikeisu As String
         Dim decxml As XmlDocument = New XmlDocument
         Dim conStart, conEnd, tuZansetu, soft, hen As System.Xml.XmlNodeList
@@ -211,9 +211,9 @@ Partial Public Class Form1
             If conEnd(0).SelectNodes("契約金額").Count <> 0 Then
 
                 syutyu = conEnd(0).Item("契約金額").InnerText
-                syutyuLeng = Decimal.Parse(syutyu)
+                syutyuKingaku = Decimal.Parse(syutyu)
 
-                hyoukouji.Rows.Add("契", "約金額", syutyuLeng.ToString("C"))
+                hyoukouji.Rows.Add("契", "約金額", syutyuKingaku.ToString("C"))
 
             Else
 
